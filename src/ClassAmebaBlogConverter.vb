@@ -533,7 +533,7 @@ EndRoutine:
                 allText = ms.Groups("json").Value
             Next
 
-            resultStr = jss.Deserialize(Of Hashtable)(allText)("imgData")("current")("imgList")(0)("imgUrl").ToString
+            resultStr = jss.DeserializeObject(allText)("imgData")("current")("imgList")(0)("imgUrl").ToString
 
             If Not IsNothing(resultStr) Then
                 resultStr = "http://stat.ameba.jp" & resultStr

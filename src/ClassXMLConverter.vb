@@ -9,7 +9,7 @@ Imports System.Web.Script.Serialization
 Public Class ClassXMLConverter
     '一時ファイルディレクトリ
     Public Const downloadTempPrefix = ".temp"
-    Public Const java_htmlcleaner = ".\htmlcleaner-2.2-all\htmlcleaner-2.2.jar"
+    Public Const java_htmlcleaner = "./htmlcleaner-2.2-all/htmlcleaner-2.2.jar"
     Public Const java_htmlcleaner_opt As String = " outcharset=utf-8 namespacesaware=false useEmptyElementTags=false useCdata=false "
 
     ' メッセージを登録するためのフォーム
