@@ -28,7 +28,6 @@ Public MustInherit Class ClassBlogConverter
         Dim exportFile As String = GetDownloadDir() & blogAccount & ".txt"
         Dim utf8 As New UTF8Encoding(False)
         _bb = isTest
-        _entryList.Clear()
 
         Dim month As New Date(fromMonth.Year, fromMonth.Month, 1)
         Do While month <= toMonth

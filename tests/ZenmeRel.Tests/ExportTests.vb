@@ -48,7 +48,7 @@ Public Class ExportTests
         form.btnExecute.PerformClick()
 
         Assert.Equal(5, EntryTitles(form.GetDownloadDir() & "acct.txt").Length)
-        Assert.DoesNotContain("entry-6", form.txtMessage.Text)
+        Assert.DoesNotContain("archive1-201404", form.txtMessage.Text)
     End Sub
 
     <Fact>
