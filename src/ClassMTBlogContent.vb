@@ -41,7 +41,7 @@ Public Class ClassMTBlogContent
   End Property
 
   '■header.basename property
-  Private _basename As String = "Publish"
+  Private _basename As String
   ReadOnly Property basenameTag As String
     Get
       Return "BASENAME: "
@@ -57,7 +57,7 @@ Public Class ClassMTBlogContent
   End Property
 
   '■header.status property
-  Private _status As String
+  Private _status As String = "Publish"
   ReadOnly Property statusTag As String
     Get
       Return "STATUS: "
@@ -388,8 +388,8 @@ Public Class ClassMTBlogContent
     '■<BLOG.header> block export
     sw.WriteLine(authorTag & author)
     sw.WriteLine(titleTag & _title)
-    sw.WriteLine(basenameTag)
-    sw.WriteLine(statusTag & basename)
+    sw.WriteLine(basenameTag & basename)
+    sw.WriteLine(statusTag & status)
     sw.WriteLine(allowCommentsTag & _allowComments.ToString)
     sw.WriteLine(allowPingsTag & _allowPings.ToString)
     sw.WriteLine(convertBreaksTag & convertbreaks)
@@ -495,13 +495,14 @@ Public Class ClassMTBlogContent
           tagStr = tagStr.Substring(0, tagStr.Length - 1) & "></" & tag & ">"
           sufStr = ret.Substring(ep + 1)
           ret = preStr & tagStr & sufStr
-          ' Resumes after the inserted closing tag so that it is not matched again.
-          sp = preStr.Length + tagStr.Length
+          ' With the step below, resumes right after the inserted closing tag so that it is not
+          ' matched again.
+          sp = preStr.Length + tagStr.Length - 1
         End If
         sp += 1
       Else
-        ' When no further tag is found and the text ends with the tag name, a ">" is appended.
-        If ret.Substring(ret.Length - tag.Length, tag.Length) = tag Then
+        ' When no further tag is found and the text ends with "<" & tag, a ">" is appended.
+        If ret.EndsWith("<" & tag, StringComparison.Ordinal) Then
           ret += ">"
         End If
       End If

@@ -97,6 +97,7 @@ Public Class ClassXMLConverter
                 short_xmlFileName = DownloadXmlFile(url, encoding, retry)
             Else
                 ShowTextBoxMessage("Error : htmlcleaner(" & cmdString & ") [" & ex.Message & "]")
+                short_xmlFileName = Nothing
             End If
         End Try
         Return short_xmlFileName
@@ -280,7 +281,7 @@ Public Class ClassXMLConverter
             ' first line of the file contains character set information
             Dim sr_t As New StreamReader(strFileName)
             ' retain the original file's encoding
-            encoding = sr_t.ReadLine().ToUpper()
+            encoding = If(sr_t.ReadLine(), "").ToUpper()
 
             sr_t.Close()
         Else
@@ -289,7 +290,7 @@ Public Class ClassXMLConverter
 
         If encoding.IndexOf("UTF-8") <> -1 Then
             File.Move(strFileName, outputFile)
-        ElseIf encoding.IndexOf("Windows-31J", StringComparison.OrdinalIgnoreCase) <> -1 Then
+        ElseIf encoding.IndexOf("Windows-31J", StringComparison.OrdinalIgnoreCase) <> -1 OrElse encoding.IndexOf("Shift_JIS", StringComparison.OrdinalIgnoreCase) <> -1 Then
             Dim sr As New StreamReader(strFileName, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim sw As New StreamWriter(outputFile, False, System.Text.Encoding.GetEncoding("utf-8"))
             encoding = sr.ReadLine()
@@ -437,7 +438,7 @@ Public Class ClassXMLConverter
                     If attrValue.Length > 0 Then
                         If oneNode.Name = attrName And oneNode.Value = attrValue Then
                             result = oneNode
-                        ElseIf oneNode.Name = "class" And oneNode.Value.Contains(" ") Then
+                        ElseIf oneNode.Name = attrName And attrName = "class" And oneNode.Value.Contains(" ") Then
                             For Each attrVal In oneNode.Value.Split(" ")
                                 If attrVal = attrValue Then
                                     result = oneNode
@@ -483,7 +484,7 @@ Public Class ClassXMLConverter
 
         Do
             Dim oneNode As XmlNode = currentNode.LastChild
-            If oneNode.NodeType = XmlNodeType.Element And oneNode.Name = "br" Then
+            If oneNode IsNot Nothing AndAlso oneNode.NodeType = XmlNodeType.Element AndAlso oneNode.Name = "br" Then
                 currentNode.RemoveChild(oneNode)
             Else
                 Exit Do
@@ -547,7 +548,9 @@ Public Class ClassXMLConverter
         ' create an instance of the XmlDocument Class
         Dim xmlDoc = New System.Xml.XmlDocument()
         ' Load the xml file into the XmlDocument
-        xmlDoc.Load(New StreamReader(xmlFile, System.Text.Encoding.GetEncoding(encode)))
+        Using reader As New StreamReader(xmlFile, System.Text.Encoding.GetEncoding(encode))
+            xmlDoc.Load(reader)
+        End Using
 
         ' Get the root element and call DisplayTree() to display the tree of
         ' element

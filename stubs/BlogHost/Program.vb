@@ -1,10 +1,12 @@
 ' Stand-in for the blog host, which is not reachable here: a small web server on 127.0.0.1 that
 ' serves the sample blog in the folder sample/ beside it. In .html files, the marker {{BASE}} is
-' replaced with this server's own base URL, since the converter follows absolute links.
+' replaced with this server's own base URL, since the converter follows absolute links, and the page
+' is sent in the charset that its <meta charset="..."> names.
 ' Usage: BlogHost.exe <port> [folder]
 Imports System.IO
 Imports System.Net
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Threading
 
 Public Module Program
@@ -56,8 +58,10 @@ Public Module Program
             Dim body As Byte() = System.IO.File.ReadAllBytes(file)
             Select Case Path.GetExtension(file).ToLowerInvariant()
                 Case ".html"
-                    response.ContentType = "text/html; charset=UTF-8"
-                    body = Encoding.UTF8.GetBytes(Encoding.UTF8.GetString(body).Replace(BaseMarker, base))
+                    Dim text As String = Encoding.UTF8.GetString(body).Replace(BaseMarker, base)
+                    Dim charset As String = Regex.Match(text, "<meta charset=""([^""]+)""").Groups(1).Value
+                    response.ContentType = "text/html; charset=" & charset
+                    body = Encoding.GetEncoding(charset).GetBytes(text)
                 Case ".gif"
                     response.ContentType = "image/gif"
                 Case ".jpg", ".jpeg"

@@ -34,6 +34,8 @@ Public Class ExportTests
         Assert.Contains("PING:" & vbLf & "TITLE: Reply post" & vbLf & "URL: http://example.com/other/1" & vbLf & "IP: " & vbLf & "BLOG NAME: Other Blog" & vbLf & "DATE: 03/07/2014 09:10:11" & vbLf & "An excerpt" & vbLf, first)
         Assert.DoesNotContain("share this", first)
         Assert.Contains("DATE: 03/12/2014 00:00:00" & vbLf, text)
+        Assert.Contains("BODY:" & vbLf & "Aha" & vbLf, text)
+        Assert.DoesNotContain("ERROR", form.txtMessage.Text)
 
         For Each image In {"photo1.gif", "thumb2.gif", "photo2.gif"}
             Assert.True(File.Exists(dir & image), image)

@@ -12,6 +12,7 @@ Public Class ImageUrlTests
     <InlineData("acct/img/photo1.gif", "{0}acct/img/photo1.gif")>
     <InlineData("ameblo.jp/acct/image-viewer.html", "http://stat.ameba.jp/user_images/20140305/photo.jpg")>
     <InlineData("acct/image-1.html", "{0}acct/img/photo2.gif")>
+    <InlineData("acct/image-sjis.html", "{0}acct/img/写真.gif")>
     <InlineData("acct/image-link.html", "{0}acct/img/link.gif")>
     <InlineData("acct/image-div.html", "{0}acct/img/div.gif")>
     <InlineData("acct/image-center.html", "{0}acct/img/center.gif")>

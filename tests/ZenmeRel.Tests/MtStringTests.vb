@@ -17,6 +17,7 @@ Public Class MtStringTests
         Dim content As New ClassMTBlogContent
         content.author = "acct"
         content.title = "Title"
+        content.basename = "first-entry"
         content.primaryCategory = "diary"
         content.addCategory("diary")
         content.addCategory("two words")
@@ -33,7 +34,7 @@ Public Class MtStringTests
         content.addPing(ping)
 
         Assert.Equal(
-            "AUTHOR: acct" & vbLf & "TITLE: Title" & vbLf & "BASENAME: " & vbLf & "STATUS: Publish" & vbLf &
+            "AUTHOR: acct" & vbLf & "TITLE: Title" & vbLf & "BASENAME: first-entry" & vbLf & "STATUS: Publish" & vbLf &
             "ALLOW COMMENTS: 1" & vbLf & "ALLOW PINGS: 1" & vbLf & "CONVERT BREAKS: richtext" & vbLf &
             "PRIMARY CATEGORY: diary" & vbLf & "CATEGORY: diary" & vbLf & "CATEGORY: ""two words""" & vbLf &
             "DATE: 03/05/2014 12:34:56" & vbLf & "TAGS: ""a"",""b c""" & vbLf & "-----" & vbLf &
