@@ -35,7 +35,7 @@ Public Class ClassAmebaBlogConverter
                     Me.Open(xmlPath)
                     GetEntryUrlByPage()
                     '   テストの時の動作
-                    If (_bb And _entryList.Count >= 5) Then
+                    If (_isTest And _entryList.Count >= 5) Then
                         Exit Do
                     End If
 
@@ -99,7 +99,7 @@ Public Class ClassAmebaBlogConverter
                     If (_entryList.IndexOf(link)) < 0 Then
                         _entryList.Add(link)
                         '   テストの時の動作
-                        If (_bb And _entryList.Count >= 5) Then
+                        If (_isTest And _entryList.Count >= 5) Then
                             Exit For
                         End If
                     End If

@@ -14,7 +14,7 @@ Public MustInherit Class ClassBlogConverter
     ' The entry being read by SetContent
     Protected _content As ClassMTBlogContent
     ' Test run: stop after the first 5 entries
-    Protected _bb As Boolean = False
+    Protected _isTest As Boolean = False
 
     Protected MustOverride Sub SetEntryList(ByVal baseUrl As String, ByVal blogAccount As String, ByVal month As Date)
     Protected MustOverride Sub SetContent(ByVal url As String)
@@ -27,12 +27,12 @@ Public MustInherit Class ClassBlogConverter
     Public Function Execute(ByVal baseUrl As String, ByVal blogAccount As String, ByVal fromMonth As Date, ByVal toMonth As Date, ByVal isTest As Boolean) As String
         Dim exportFile As String = GetDownloadDir() & blogAccount & ".txt"
         Dim utf8 As New UTF8Encoding(False)
-        _bb = isTest
+        _isTest = isTest
 
         Dim month As New Date(fromMonth.Year, fromMonth.Month, 1)
         Do While month <= toMonth
             SetEntryList(baseUrl, blogAccount, month)
-            If _bb And _entryList.Count >= 5 Then
+            If _isTest And _entryList.Count >= 5 Then
                 Exit Do
             End If
             month = month.AddMonths(1)
