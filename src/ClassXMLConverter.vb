@@ -69,10 +69,10 @@ Public Class ClassXMLConverter
 
         End If
 
-        Dim cmdString As String = "java -jar " & java_htmlcleaner & " src=""" & url.Replace("""", "%22") & """ incharset=" & encoding & " outcharset=utf-8 namespacesaware=false useEmptyElementTags=false useCdata=false dest=""" & short_xmlFileName & """"
+        Dim cmdString As String = "java -jar " & java_htmlcleaner & " src=""" & url.Replace("""", "%22") & """ incharset=" & encoding & java_htmlcleaner_opt & "dest=""" & short_xmlFileName & """"
 
         Try
-            Dim xs As Integer = Shell(cmdString, AppWinStyle.Hide, True)
+            Shell(cmdString, AppWinStyle.Hide, True)
             If Not File.Exists(short_xmlFileName) Then
                 retry += 1
                 ShowTextBoxMessage("    --> NotAccess! ReTry(" & retry & ") " & url & " (" & encoding & ")")
