@@ -47,13 +47,11 @@ Public Class ClassXMLConverter
     End Sub
 
     Protected Function GetDownloadDir() As String
-        Dim strDownloadDir As String = _parentObject.GetDownloadDir()
-        Return strDownloadDir
+        Return _parentObject.GetDownloadDir()
     End Function
 
     Protected Function GetEncode() As String
-        Dim strEncode As String = _parentObject.GetEncode()
-        Return strEncode
+        Return _parentObject.GetEncode()
     End Function
 
     '################################################################################
@@ -201,8 +199,7 @@ Public Class ClassXMLConverter
 
             Dim downOrgFileName As String = short_xmlFileName.Replace("\", "/")
             ' Download the XML file using HtmlCleaner
-            Dim embeddedXmlFileName2 As String = short_xmlFileName
-            short_xmlFileName = DownloadXmlFile(embeddedXmlFileName2, "utf-8")
+            short_xmlFileName = DownloadXmlFile(short_xmlFileName, "utf-8")
             File.Delete(downOrgFileName)
 
             Return short_xmlFileName
@@ -229,8 +226,7 @@ Public Class ClassXMLConverter
 
         Dim downOrgFileName As String = short_xmlFileName.Replace("\", "/")
         ' Download the XML file using HtmlCleaner
-        Dim embeddedXmlFileName = short_xmlFileName
-        short_xmlFileName = DownloadXmlFile(embeddedXmlFileName)
+        short_xmlFileName = DownloadXmlFile(short_xmlFileName)
         File.Delete(downOrgFileName)
 
         Return short_xmlFileName
@@ -388,7 +384,7 @@ Public Class ClassXMLConverter
 
     Private Function IsExistAttribute(ByVal node As XmlNode, ByVal ownerElementName As String, ByVal attrName As String, ByVal attrValue As String) As Boolean
         Dim result As Boolean = False
-        If node.HasChildNodes AndAlso node.HasChildNodes AndAlso XmlNodeType.Element = node.NodeType And ownerElementName = node.Name AndAlso GetAttributeNode(node, attrName, attrValue) IsNot Nothing Then
+        If node.HasChildNodes AndAlso XmlNodeType.Element = node.NodeType And ownerElementName = node.Name AndAlso GetAttributeNode(node, attrName, attrValue) IsNot Nothing Then
             result = True
         End If
         Return result
@@ -476,21 +472,17 @@ Public Class ClassXMLConverter
     ''' <returns>取得したデータ</returns>
     ''' <remarks></remarks>
     Protected Function GetChildNodeValues(ByVal node As XmlNode) As String
-        Dim retDoc As New XmlDocument()
-        Dim sw As New StringWriter()
-
-        Dim currentNode As XmlNode = node
-        AutoCleanNode(currentNode)
+        AutoCleanNode(node)
 
         Do
-            Dim oneNode As XmlNode = currentNode.LastChild
+            Dim oneNode As XmlNode = node.LastChild
             If oneNode IsNot Nothing AndAlso oneNode.NodeType = XmlNodeType.Element AndAlso oneNode.Name = "br" Then
-                currentNode.RemoveChild(oneNode)
+                node.RemoveChild(oneNode)
             Else
                 Exit Do
             End If
         Loop
-        Return currentNode.InnerXml
+        Return node.InnerXml
     End Function
 
     Public Function RemoveTag(ByVal parent As XmlNode, ByVal tagName As String) As XmlNode
