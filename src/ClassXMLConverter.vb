@@ -289,13 +289,13 @@ Public Class ClassXMLConverter
         ElseIf encoding.IndexOf("Windows-31J", StringComparison.OrdinalIgnoreCase) <> -1 OrElse encoding.IndexOf("Shift_JIS", StringComparison.OrdinalIgnoreCase) <> -1 Then
             Dim sr As New StreamReader(strFileName, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim sw As New StreamWriter(outputFile, False, System.Text.Encoding.GetEncoding("utf-8"))
-            encoding = sr.ReadLine()
-            Do Until encoding Is Nothing
-                encoding = encoding.Replace("<?xml version=""1.0"" encoding=""SHIFT-JIS""?>", "<?xml version=""1.0"" encoding=""UTF-8""?>")
-                encoding = encoding.Replace("charset=euc-jp", "charset=utf-8")
+            Dim line As String = sr.ReadLine()
+            Do Until line Is Nothing
+                line = line.Replace("<?xml version=""1.0"" encoding=""SHIFT-JIS""?>", "<?xml version=""1.0"" encoding=""UTF-8""?>")
+                line = line.Replace("charset=euc-jp", "charset=utf-8")
                 ' write the data of one line to the stream.
-                sw.WriteLine(encoding)
-                encoding = sr.ReadLine()
+                sw.WriteLine(line)
+                line = sr.ReadLine()
             Loop
             sr.Close()
             sw.Close()
@@ -303,13 +303,13 @@ Public Class ClassXMLConverter
         Else
             Dim sr As New StreamReader(strFileName, System.Text.Encoding.GetEncoding("euc-jp"))
             Dim sw As New StreamWriter(outputFile, False, System.Text.Encoding.GetEncoding("utf-8"))
-            encoding = sr.ReadLine()
-            Do Until encoding Is Nothing
-                encoding = encoding.Replace("<?xml version=""1.0"" encoding=""EUC-JP""?>", "<?xml version=""1.0"" encoding=""UTF-8""?>")
-                encoding = encoding.Replace("charset=euc-jp", "charset=utf-8")
+            Dim line As String = sr.ReadLine()
+            Do Until line Is Nothing
+                line = line.Replace("<?xml version=""1.0"" encoding=""EUC-JP""?>", "<?xml version=""1.0"" encoding=""UTF-8""?>")
+                line = line.Replace("charset=euc-jp", "charset=utf-8")
                 ' write the data of one line to the stream.
-                sw.WriteLine(encoding)
-                encoding = sr.ReadLine()
+                sw.WriteLine(line)
+                line = sr.ReadLine()
             Loop
             sr.Close()
             sw.Close()
