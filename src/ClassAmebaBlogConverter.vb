@@ -582,10 +582,10 @@ EndRoutine:
     End Function
 
     Private Function GetImageUrl2() As String
-        Dim url As String
+        Dim markup As String
         Dim rootNode As XmlNode
         Dim nodeList As ArrayList
-        Dim resultList As String = Nothing
+        Dim imageUrl As String = Nothing
         Dim indexS, indexE As Integer
 
         Try
@@ -594,14 +594,14 @@ EndRoutine:
             nodeList = GetElementsByTagName(rootNode, "a", "id", "imageLink")
             If (Not IsNothing(nodeList)) Then
                 If (nodeList.Count > 0) Then
-                    For Each templete As XmlNode In nodeList
-                        url = templete.InnerXml
+                    For Each node As XmlNode In nodeList
+                        markup = node.InnerXml
                         ' The 5 skips `src="`, and the value runs to the next double quote. For
                         ' example, `<img src="x.jpg">` gives x.jpg. A double-quoted src is
                         ' required.
-                        indexS = url.IndexOf("src=") + 5
-                        indexE = url.IndexOf("""", indexS)
-                        resultList = url.Substring(indexS, indexE - indexS)
+                        indexS = markup.IndexOf("src=") + 5
+                        indexE = markup.IndexOf("""", indexS)
+                        imageUrl = markup.Substring(indexS, indexE - indexS)
                         Exit For
                     Next
                 End If
@@ -609,14 +609,14 @@ EndRoutine:
         Catch ex As Exception
             Throw ex
         End Try
-        Return resultList
+        Return imageUrl
     End Function
 
     Private Function GetImageUrl3() As String
-        Dim url As String
+        Dim markup As String
         Dim rootNode As XmlNode
         Dim nodeList As ArrayList
-        Dim resultList As String = Nothing
+        Dim imageUrl As String = Nothing
         Dim indexS, indexE As Integer
 
         Try
@@ -624,13 +624,13 @@ EndRoutine:
             nodeList = GetElementsByTagName(rootNode, "div", "id", "imageMain")
             If (Not IsNothing(nodeList)) Then
                 If (nodeList.Count > 0) Then
-                    For Each templete As XmlNode In nodeList
-                        url = templete.InnerXml
+                    For Each node As XmlNode In nodeList
+                        markup = node.InnerXml
                         ' The same text scan as GetImageUrl2, applied to the contents of the
                         ' imageMain div.
-                        indexS = url.IndexOf("src=") + 5
-                        indexE = url.IndexOf("""", indexS)
-                        resultList = url.Substring(indexS, indexE - indexS)
+                        indexS = markup.IndexOf("src=") + 5
+                        indexE = markup.IndexOf("""", indexS)
+                        imageUrl = markup.Substring(indexS, indexE - indexS)
                         Exit For
                     Next
                 End If
@@ -638,14 +638,14 @@ EndRoutine:
         Catch ex As Exception
             Throw ex
         End Try
-        Return resultList
+        Return imageUrl
     End Function
 
     Private Function GetImageUrl4() As String
-        Dim url As String
+        Dim markup As String
         Dim rootNode As XmlNode
         Dim nodeList As ArrayList
-        Dim resultList As String = Nothing
+        Dim imageUrl As String = Nothing
         Dim indexS, indexE As Integer
 
         Try
@@ -653,13 +653,13 @@ EndRoutine:
             nodeList = GetElementsByTagName(rootNode, "img", "id", "centerImg")
             If (Not IsNothing(nodeList)) Then
                 If (nodeList.Count > 0) Then
-                    For Each templete As XmlNode In nodeList
+                    For Each node As XmlNode In nodeList
                         ' OuterXml is used because src sits on this element itself, unlike the
                         ' InnerXml used in the two scans above.
-                        url = templete.OuterXml
-                        indexS = url.IndexOf("src=") + 5
-                        indexE = url.IndexOf("""", indexS)
-                        resultList = url.Substring(indexS, indexE - indexS)
+                        markup = node.OuterXml
+                        indexS = markup.IndexOf("src=") + 5
+                        indexE = markup.IndexOf("""", indexS)
+                        imageUrl = markup.Substring(indexS, indexE - indexS)
                         Exit For
                     Next
                 End If
@@ -667,7 +667,7 @@ EndRoutine:
         Catch ex As Exception
             Throw ex
         End Try
-        Return resultList
+        Return imageUrl
     End Function
 
 End Class
