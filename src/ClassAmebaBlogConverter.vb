@@ -478,7 +478,7 @@ EndRoutine:
 
             ' The embedded viewer data is tried first, and only for ameblo.jp addresses.
             If url.Contains("ameblo.jp") Then
-                imageUrl = CStr(GetAmebloImageUrl1305())
+                imageUrl = GetAmebloViewerImageUrl()
             End If
             ' In VB an empty string also equals Nothing, so an empty result falls through to the
             ' next extractor.
@@ -517,7 +517,7 @@ EndRoutine:
     ''' Any failure, such as no match, a missing key or bad JSON, is reported and gives Nothing, so
     ''' the HTML fallbacks still run. If there are several matches, the last one is used.
     ''' </summary>
-    Private Function GetAmebloImageUrl1305()
+    Private Function GetAmebloViewerImageUrl() As String
         Dim resultStr As String = Nothing
 
         '   アメブロの画像ビューアに埋め込まれたJSONから画像URLを取得する
