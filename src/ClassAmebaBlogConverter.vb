@@ -133,8 +133,6 @@ Public Class ClassAmebaBlogConverter
                     Exit For
                 Next
             End If
-            ' The Finally block still runs before control reaches EndRoutine.
-            GoTo EndRoutine
         Catch ex As Exception
             Throw
         Finally
@@ -142,7 +140,6 @@ Public Class ClassAmebaBlogConverter
             nodeList = Nothing
             node = Nothing
         End Try
-EndRoutine:
         Return url
     End Function
 
@@ -377,14 +374,12 @@ EndRoutine:
                     End If
                 Next
             End If
-            GoTo EndRoutine
         Catch ex As Exception
             Throw
         Finally
             rootNode = Nothing
             node = Nothing
         End Try
-EndRoutine:
         Return nextUrl
     End Function
 
@@ -566,7 +561,6 @@ EndRoutine:
                     Next
                 End If
             End If
-            GoTo EndRoutine
 
         Catch ex As Exception
 
@@ -577,7 +571,6 @@ EndRoutine:
             node = Nothing
             nodeList = Nothing
         End Try
-EndRoutine:
         Return url
     End Function
 
