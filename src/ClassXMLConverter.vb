@@ -574,11 +574,9 @@ Public Class ClassXMLConverter
 
         If XmlNodeType.Element = node.NodeType Then
             Dim attributes As XmlNamedNodeMap = node.Attributes
-            Dim objAttribute As Object
-            For Each objAttribute In attributes
-                Dim xnAttribute As XmlNode = DirectCast(objAttribute, XmlNode)
+            For Each xnAttribute As XmlNode In attributes
                 Console.Write(" " + xnAttribute.Name + "<" + xnAttribute.Value + "> ")
-            Next objAttribute
+            Next
         End If
         Console.WriteLine()
     End Sub
